@@ -1,0 +1,213 @@
+using System;
+using System.Linq;
+using System.Text;
+using System.Net;
+using System.IO;
+
+namespace SMSManager
+{
+    /// <summary>
+    /// دوال إدارة المجموعات العددية للنظام
+    /// </summary>
+    public class Contacts
+    {
+        #region Insert
+        /// <summary>
+        /// دالة إضافة مجموعة عددية جديدة مع أرقام أرقام ويمكن تغيير شكل الخرج من خلال متغير
+        /// </summary>
+        /// <param name="GroupID">رقم المجموعة</param>
+        /// <param name="numbers">قائمة الأرقام المراد إضافتها مع الفصل بينهم بفاصلة "," فقط</param>
+        /// <param name="returnType">نوع الخرج بين xml, string, json</param>
+        /// <returns>دالة بنفس نوع قيمة الخرج بعد تنفيذ الأمر بنجاح</returns>
+        /// <remarks>
+        /// string WithReturnString = 
+        ///              Contacts.Add("0", "966555555551,966555555552,966555555553", "string");
+        /// string WithReturnXml    = 
+        ///              Contacts.Add("0", "966555555551,966555555552,966555555553", "xml");
+        /// string WithReturnJson   = 
+        ///              Contacts.Add("0", "966555555551,966555555552,966555555553", "json");
+        /// </remarks>
+        public static string Insert(string GroupID, string numbers, string returnType, string name = "")
+        {
+            string returned_result = "";
+            string Message = "";
+
+            if (Provider.CodeRequired)
+            {
+                if (!Provider.IsMathch)
+                {
+                    Message = "غير مصرح لك بالعملية";
+                    return Message;
+                }
+            }
+            try
+            {
+                string reqUriString = Provider.PrivateAPI + "addNumbers.php?username=" + User.UserName + "&password=" + User.Password +
+                    "&gId=" + GroupID + "&return=" + returnType + "&numbers=" + numbers;
+
+                if (name != "")
+                    reqUriString = reqUriString + "&name=" + name;
+
+                WebRequest req = HttpWebRequest.Create(reqUriString);
+                WebProxy proxyobi = new WebProxy();
+                if (proxy.UseProxy && proxy.UseProxy)
+                {
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
+                    {
+                        proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
+                    }
+                    NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    proxyobi.Credentials = nc;
+                    proxyobi.BypassProxyOnLocal = true;
+                    req.Proxy = proxyobi;
+                }
+
+                using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
+                {
+                    returned_result = sr.ReadToEnd().Trim();
+                    Message = returned_result;
+                    return Message;
+                }
+            }
+            catch (Exception ex)
+            {
+                return returned_result;
+            }
+        }
+
+        /// <summary>
+        /// دالة إضافة مجموعة عددية جديدة مع أرقام أرقام ويمكن تغيير شكل الخرج من خلال متغير
+        /// </summary>
+        /// <param name="GroupID">رقم المجموعة</param>
+        /// <param name="numbers">قائمة الأرقام المراد إضافتها مع الفصل بينهم بفاصلة "," فقط</param>
+        /// <param name="returnType">نوع الخرج بين xml, string, json</param>
+        /// <returns>دالة بنفس نوع قيمة الخرج بعد تنفيذ الأمر بنجاح</returns>
+        /// <remarks>
+        /// string WithReturnString = 
+        ///              Contacts.Add("0", "966555555551,966555555552,966555555553", "string");
+        /// string WithReturnXml    = 
+        ///              Contacts.Add("0", "966555555551,966555555552,966555555553", "xml");
+        /// string WithReturnJson   = 
+        ///              Contacts.Add("0", "966555555551,966555555552,966555555553", "json");
+        /// </remarks>
+        public static string Add(string GroupID, string numbers, string returnType, string name = "")
+        {
+            try
+            {
+                string Error = "";
+                string usernameb = User.UserName;
+                string passwordb = User.Password;
+                string p5272 = "";
+                string requestFields = "";
+
+                StringBuilder sb5192 = new StringBuilder();
+                sb5192.Append(string.Format("{0}username={1}&password={2}&gId=", Error, usernameb, passwordb));
+                sb5192.Append(GroupID);
+                sb5192.Append(string.Format("&numbers={0}", numbers));
+                sb5192.Append(string.Format("&name={0}", name));
+                sb5192.Append("&return=" + returnType);
+                sb5192.Append("&nSeparator=,");
+
+                requestFields = sb5192.ToString();
+
+                StreamWriter RequestWriter = null;
+                string serverip = Provider.PrivateAPI + "addNumbers.php?";
+                WebRequest request8981 = HttpWebRequest.Create(serverip);
+                WebProxy proxyobi = new WebProxy();
+
+                if (proxy.UseProxy)
+                {
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
+                    {
+                        proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
+                    }
+                    NetworkCredential c7881 = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    proxyobi.Credentials = c7881;
+                    proxyobi.BypassProxyOnLocal = true;
+                    request8981.Proxy = proxyobi;
+                }
+
+                (request8981 as HttpWebRequest).Method = "POST";
+                (request8981 as HttpWebRequest).ContentLength = System.Text.Encoding.UTF8.GetByteCount(requestFields);
+                (request8981 as HttpWebRequest).ContentType = "application/x-www-form-urlencoded";
+
+                try
+                {
+                    RequestWriter = new StreamWriter((request8981 as HttpWebRequest).GetRequestStream());
+                    RequestWriter.Write(requestFields);
+                }
+                catch (Exception ex)
+                {
+                }
+                finally
+                {
+                    if (RequestWriter != null)
+                        RequestWriter.Close();
+                }
+
+                HttpWebResponse response = (HttpWebResponse)(request8981 as HttpWebRequest).GetResponse();
+                StreamReader sr = null;
+                sr = new StreamReader(response.GetResponseStream());
+                p5272 = sr.ReadToEnd();
+                sr.Close();
+
+                return p5272;
+            }
+            catch (Exception Err)
+            {
+                return "";
+            }
+        }
+        #endregion
+
+        #region Delete
+        /// <summary>
+        /// دالة حذف رقم من النظام
+        /// </summary>
+        /// <param name="ID">المعرف الخاص برقم الجوال المراد حذفه</param>
+        /// <returns>رسالة النجاج أو خطأ</returns>
+        public static string Delete(string ID, string returnType = "string")
+        {
+            string returned_result = "";
+            string Message;
+            if (Provider.CodeRequired)
+            {
+                if (!Provider.IsMathch)
+                {
+                    Message = "غير مصرح لك بالعملية";
+                    return Message;
+                }
+            }
+            try
+            {
+                string reqUriString = Provider.PrivateAPI + "deleteNumber.php?username=" + User.UserName + "&password=" + User.Password +
+                    "&id=" + ID + "&return=" + returnType;
+                WebRequest req = HttpWebRequest.Create(reqUriString);
+                WebProxy proxyobi = new WebProxy();
+                if (proxy.UseProxy && proxy.UseProxy)
+                {
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
+                    {
+                        proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
+                    }
+                    NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    proxyobi.Credentials = nc;
+                    proxyobi.BypassProxyOnLocal = true;
+                    req.Proxy = proxyobi;
+                }
+
+                using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
+                {
+                    returned_result = sr.ReadToEnd().Trim();
+                    Message = returned_result;
+                    return Message;
+                }
+            }
+            catch (Exception ex)
+            {
+                return returned_result;
+            }
+        }
+        #endregion
+    }
+}

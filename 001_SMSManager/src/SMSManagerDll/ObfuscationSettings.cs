@@ -1,0 +1,6 @@
+namespace SMSManagerDll
+{
+    class ObfuscationSettings
+    {
+    }
+}
