@@ -214,7 +214,7 @@ Public NotInheritable Class SMSAddIn
 
     End Function
     Public Function GetSelectedCellCount() As Integer
-
+        GetSelectedCellCount = Application.Selection.Count
     End Function
     ''' <summary>
     ''' Closing any workbook puts the ribbon back in its login state, hiding the data and SMS

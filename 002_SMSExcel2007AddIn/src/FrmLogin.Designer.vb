@@ -1,0 +1,159 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class FrmLogin
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.TxtSite = New System.Windows.Forms.TextBox()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.TxtUserName = New System.Windows.Forms.TextBox()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.TxtPassword = New System.Windows.Forms.TextBox()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.TxtSecCode = New System.Windows.Forms.TextBox()
+        Me.LblError = New System.Windows.Forms.Label()
+        Me.BtnOK = New System.Windows.Forms.Button()
+        Me.BtnCancel = New System.Windows.Forms.Button()
+        Me.SuspendLayout()
+        '
+        'Label1
+        '
+        Me.Label1.Location = New System.Drawing.Point(12, 15)
+        Me.Label1.Size = New System.Drawing.Size(110, 20)
+        Me.Label1.Text = "الموقع"
+        Me.Label1.Name = "Label1"
+        '
+        'TxtSite
+        '
+        Me.TxtSite.Location = New System.Drawing.Point(125, 12)
+        Me.TxtSite.Size = New System.Drawing.Size(220, 20)
+        Me.TxtSite.Name = "TxtSite"
+        Me.TxtSite.TabIndex = 1
+        '
+        'Label2
+        '
+        Me.Label2.Location = New System.Drawing.Point(12, 45)
+        Me.Label2.Size = New System.Drawing.Size(110, 20)
+        Me.Label2.Text = "اسم المستخدم"
+        Me.Label2.Name = "Label2"
+        '
+        'TxtUserName
+        '
+        Me.TxtUserName.Location = New System.Drawing.Point(125, 42)
+        Me.TxtUserName.Size = New System.Drawing.Size(220, 20)
+        Me.TxtUserName.Name = "TxtUserName"
+        Me.TxtUserName.TabIndex = 3
+        '
+        'Label3
+        '
+        Me.Label3.Location = New System.Drawing.Point(12, 75)
+        Me.Label3.Size = New System.Drawing.Size(110, 20)
+        Me.Label3.Text = "كلمة المرور"
+        Me.Label3.Name = "Label3"
+        '
+        'TxtPassword
+        '
+        Me.TxtPassword.Location = New System.Drawing.Point(125, 72)
+        Me.TxtPassword.Size = New System.Drawing.Size(220, 20)
+        Me.TxtPassword.UseSystemPasswordChar = True
+        Me.TxtPassword.Name = "TxtPassword"
+        Me.TxtPassword.TabIndex = 5
+        '
+        'Label4
+        '
+        Me.Label4.Location = New System.Drawing.Point(12, 105)
+        Me.Label4.Size = New System.Drawing.Size(110, 20)
+        Me.Label4.Text = "كود الأمان"
+        Me.Label4.Name = "Label4"
+        '
+        'TxtSecCode
+        '
+        Me.TxtSecCode.Location = New System.Drawing.Point(125, 102)
+        Me.TxtSecCode.Size = New System.Drawing.Size(220, 20)
+        Me.TxtSecCode.Name = "TxtSecCode"
+        Me.TxtSecCode.TabIndex = 7
+        '
+        'LblError
+        '
+        Me.LblError.Location = New System.Drawing.Point(12, 135)
+        Me.LblError.Size = New System.Drawing.Size(333, 36)
+        Me.LblError.ForeColor = System.Drawing.Color.Red
+        Me.LblError.Name = "LblError"
+        '
+        'BtnOK
+        '
+        Me.BtnOK.Location = New System.Drawing.Point(245, 180)
+        Me.BtnOK.Size = New System.Drawing.Size(100, 28)
+        Me.BtnOK.Text = "دخول"
+        Me.BtnOK.Name = "BtnOK"
+        Me.BtnOK.TabIndex = 9
+        '
+        'BtnCancel
+        '
+        Me.BtnCancel.Location = New System.Drawing.Point(135, 180)
+        Me.BtnCancel.Size = New System.Drawing.Size(100, 28)
+        Me.BtnCancel.Text = "إلغاء"
+        Me.BtnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.BtnCancel.Name = "BtnCancel"
+        Me.BtnCancel.TabIndex = 10
+        '
+        'FrmLogin
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(360, 220)
+        Me.Controls.Add(Me.BtnCancel)
+        Me.Controls.Add(Me.BtnOK)
+        Me.Controls.Add(Me.LblError)
+        Me.Controls.Add(Me.TxtSecCode)
+        Me.Controls.Add(Me.Label4)
+        Me.Controls.Add(Me.TxtPassword)
+        Me.Controls.Add(Me.Label3)
+        Me.Controls.Add(Me.TxtUserName)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.TxtSite)
+        Me.Controls.Add(Me.Label1)
+        Me.AcceptButton = Me.BtnOK
+        Me.CancelButton = Me.BtnCancel
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Name = "FrmLogin"
+        Me.RightToLeft = System.Windows.Forms.RightToLeft.Yes
+        Me.RightToLeftLayout = True
+        Me.Text = "تسجيل الدخول"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents TxtSite As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents TxtUserName As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents TxtPassword As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents TxtSecCode As System.Windows.Forms.TextBox
+    Friend WithEvents LblError As System.Windows.Forms.Label
+    Friend WithEvents BtnOK As System.Windows.Forms.Button
+    Friend WithEvents BtnCancel As System.Windows.Forms.Button
+End Class
