@@ -9,7 +9,6 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Text;
-using System.Threading;
 using System.Web;
 using System.Web.Script.Serialization;
 using System.Xml.Linq;
@@ -49,7 +48,22 @@ namespace SmsGateway
         {
             listener.Prefixes.Add("http://*:" + port + "/");
             listener.Start();
-            new Thread(() => { while (listener.IsListening) try { Handle(listener.GetContext()); } catch (Exception) { } }) { IsBackground = true }.Start();
+            listener.BeginGetContext(Next, null);
+        }
+
+        void Next(IAsyncResult request)
+        {
+            HttpListenerContext context;
+            try
+            {
+                context = listener.EndGetContext(request);
+                listener.BeginGetContext(Next, null);
+            }
+            catch (Exception)
+            {
+                return; // stopped
+            }
+            Handle(context);
         }
 
         public void Stop() { listener.Close(); }
