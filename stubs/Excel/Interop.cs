@@ -22,7 +22,10 @@ namespace Microsoft.Office.Interop.Excel
         public Workbook ActiveWorkbook { get; internal set; }
         public Worksheet ActiveSheet { get { return ActiveWorkbook.ActiveSheet; } }
         public List<Worksheet> Worksheets { get { return ActiveWorkbook.Worksheets; } }
-        public Range Selection { get; internal set; }
+        Range selection;
+
+        /// <summary>The selected range; A1 of the active sheet until something is selected.</summary>
+        public Range Selection { get { return selection ?? ActiveSheet.Range("A1"); } internal set { selection = value; } }
         public Range Cells { get { return ActiveSheet.Cells; } }
         public Range Rows { get { return Cells.Rows; } }
         public Range Columns { get { return Cells.Columns; } }
