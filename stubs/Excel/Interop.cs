@@ -86,10 +86,10 @@ namespace Microsoft.Office.Interop.Excel
         Range Parse(string address)
         {
             var match = Regex.Match(address.Trim().ToUpperInvariant(), @"^\$?([A-Z]{1,3})\$?(\d+)$");
-            int row;
-            if (!match.Success || !int.TryParse(match.Groups[2].Value, out row) || row < 1 || row > MaxRows || ColumnNumber(match.Groups[1].Value) > MaxColumns)
+            int row, column = match.Success ? ColumnNumber(match.Groups[1].Value) : 0;
+            if (!match.Success || !int.TryParse(match.Groups[2].Value, out row) || row < 1 || row > MaxRows || column > MaxColumns)
                 throw new ArgumentException("Not a cell address: " + address);
-            return new Range(this, row, ColumnNumber(match.Groups[1].Value), row, ColumnNumber(match.Groups[1].Value));
+            return new Range(this, row, column);
         }
 
         internal static int ColumnNumber(string letters) { return letters.Aggregate(0, (n, c) => n * 26 + c - 'A' + 1); }
