@@ -34,7 +34,7 @@ class Program
             Console.WriteLine("No activated sender name");
             return 1;
         }
-        Console.WriteLine("Reply: " + SMS.Send("Example", "1.0", args[4], senders[0].SenderName, Uri.EscapeDataString(args[5]), "1"));
+        Console.WriteLine("Reply: " + SMS.Send("Example", "1.0", args[4], senders[0].SenderName, args[5], "1"));
         Console.WriteLine("Balance: " + Functions.GetBalance());
         return 0;
     }

@@ -42,11 +42,11 @@ namespace SMSManager
             }
             try
             {
-                string reqUriString = Provider.PrivateAPI + "addNumbers.php?username=" + User.UserName + "&password=" + User.Password +
-                    "&gId=" + GroupID + "&return=" + returnType + "&numbers=" + numbers;
+                string reqUriString = Provider.PrivateAPI + "addNumbers.php?username=" + Functions.Encode(User.UserName) + "&password=" + Functions.Encode(User.Password) +
+                    "&gId=" + GroupID + "&return=" + returnType + "&numbers=" + Functions.Encode(numbers);
 
                 if (name != "")
-                    reqUriString = reqUriString + "&name=" + name;
+                    reqUriString = reqUriString + "&name=" + Functions.Encode(name);
 
                 WebRequest req = HttpWebRequest.Create(reqUriString);
                 WebProxy proxyobi = new WebProxy();
@@ -101,10 +101,10 @@ namespace SMSManager
                 string requestFields = "";
 
                 StringBuilder sb5192 = new StringBuilder();
-                sb5192.Append(string.Format("{0}username={1}&password={2}&gId=", Error, usernameb, passwordb));
+                sb5192.Append(string.Format("{0}username={1}&password={2}&gId=", Error, Functions.Encode(usernameb), Functions.Encode(passwordb)));
                 sb5192.Append(GroupID);
-                sb5192.Append(string.Format("&numbers={0}", numbers));
-                sb5192.Append(string.Format("&name={0}", name));
+                sb5192.Append(string.Format("&numbers={0}", Functions.Encode(numbers)));
+                sb5192.Append(string.Format("&name={0}", Functions.Encode(name)));
                 sb5192.Append("&return=" + returnType);
                 sb5192.Append("&nSeparator=,");
 
@@ -180,7 +180,7 @@ namespace SMSManager
             }
             try
             {
-                string reqUriString = Provider.PrivateAPI + "deleteNumber.php?username=" + User.UserName + "&password=" + User.Password +
+                string reqUriString = Provider.PrivateAPI + "deleteNumber.php?username=" + Functions.Encode(User.UserName) + "&password=" + Functions.Encode(User.Password) +
                     "&id=" + ID + "&return=" + returnType;
                 WebRequest req = HttpWebRequest.Create(reqUriString);
                 WebProxy proxyobi = new WebProxy();

@@ -7,14 +7,14 @@ namespace SMSManager
 {
     public class Functions
     {
-        private static string Encode(string value)
+        internal static string Encode(string value)
         {
             return value == null ? string.Empty : Uri.EscapeDataString(value);
         }
 
         public static bool chekURL(string url)
         {
-            if (!url.ToLower().StartsWith("http://"))
+            if (!url.ToLower().StartsWith("http://") && !url.ToLower().StartsWith("https://"))
             {
                 url = "http://" + url;
             }
@@ -248,12 +248,12 @@ namespace SMSManager
             string Url = Provider.PrivateAPI + "getarchive.php?username="
            + Encode(User.UserName) + "&password=" + Encode(User.Password);
 
-            Url += "&page=" + Page;
-            Url += "&maxperone=" + maxperone;
-            Url += "&recivername=" + recivername;
-            Url += "&msg=" + msg;
-            Url += "&sendername=" + sendername;
-            Url += "&datetime=" + datetime;
+            Url += "&page=" + Encode(Page);
+            Url += "&maxperone=" + Encode(maxperone);
+            Url += "&recivername=" + Encode(recivername);
+            Url += "&msg=" + Encode(msg);
+            Url += "&sendername=" + Encode(sendername);
+            Url += "&datetime=" + Encode(datetime);
 
             Url += "&return=xml";
 
@@ -289,13 +289,13 @@ namespace SMSManager
             string Url = Provider.PrivateAPI + "getarchivelaster.php?username="
                 + Encode(User.UserName) + "&password=" + Encode(User.Password);
 
-            Url += "&page=" + Page;
-            Url += "&maxperone=" + maxperone;
-            Url += "&recivername=" + recivername;
-            Url += "&msg=" + msg;
-            Url += "&sendername=" + sendername;
-            Url += "&datetime=" + datetime;
-            Url += "&datetime2=" + datetime2;
+            Url += "&page=" + Encode(Page);
+            Url += "&maxperone=" + Encode(maxperone);
+            Url += "&recivername=" + Encode(recivername);
+            Url += "&msg=" + Encode(msg);
+            Url += "&sendername=" + Encode(sendername);
+            Url += "&datetime=" + Encode(datetime);
+            Url += "&datetime2=" + Encode(datetime2);
 
             Url += "&return=xml";
 
@@ -334,10 +334,10 @@ namespace SMSManager
                 string Url = Provider.PrivateAPI + "getGroupNumbers.php?username="
                 + Encode(User.UserName) + "&password=" + Encode(User.Password);
 
-                Url += "&page=" + Page;
-                Url += "&maxperone=" + maxperone;
-                Url += "&gsubid=" + gsubid;
-                Url += "&searchword=" + searchword;
+                Url += "&page=" + Encode(Page);
+                Url += "&maxperone=" + Encode(maxperone);
+                Url += "&gsubid=" + Encode(gsubid);
+                Url += "&searchword=" + Encode(searchword);
 
                 Url += "&return=xml";
 

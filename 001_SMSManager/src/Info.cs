@@ -46,7 +46,14 @@ namespace SMSManager
                                 platform = "Windows XP";
                             break;
                         case 6:
-                            platform = "Windows 7";
+                            if (osInfo.Version.Minor == 0)
+                                platform = "Windows Vista";
+                            else if (osInfo.Version.Minor == 1)
+                                platform = "Windows 7";
+                            else if (osInfo.Version.Minor == 2)
+                                platform = "Windows 8";
+                            else
+                                platform = "Windows 8.1";
                             break;
                         case 7:
                             platform = "Windows 8";
@@ -65,7 +72,7 @@ namespace SMSManager
             try
             {
                 IPAddress[] localIPs = Dns.GetHostAddresses(Dns.GetHostName());
-                return "Local IP: " + localIPs[localIPs.Length - 2].ToString();
+                return "Local IP: " + Array.Find(localIPs, a => a.AddressFamily == System.Net.Sockets.AddressFamily.InterNetwork).ToString();
             }
             catch (Exception)
             {

@@ -17,7 +17,7 @@ namespace SMSManager
             {
                 WebRequest Myrequests;
                 WebProxy myProxy = new WebProxy();
-                string Url = Provider.PrivateAPI + "registerMeSubscrip.php?groupCode=" + groupnum + "&mobile=" + number;
+                string Url = Provider.PrivateAPI + "registerMeSubscrip.php?groupCode=" + groupnum + "&mobile=" + Functions.Encode(number);
                 Myrequests = WebRequest.Create(Url);
                 if (proxy.UseProxy == true)
                 {
@@ -56,7 +56,7 @@ namespace SMSManager
             {
                 WebRequest Myrequests;
                 WebProxy myProxy = new WebProxy();
-                string Url = Provider.PrivateAPI + "registerMeUnSubscrip.php?groupCode=" + groupnum + "&mobile=" + number;
+                string Url = Provider.PrivateAPI + "registerMeUnSubscrip.php?groupCode=" + groupnum + "&mobile=" + Functions.Encode(number);
                 Myrequests = WebRequest.Create(Url);
                 if (proxy.UseProxy == true)
                 {

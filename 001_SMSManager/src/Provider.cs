@@ -25,13 +25,14 @@ namespace SMSManager
         {
             CanContinue = true;
 
-            Domain = Domain.ToLower().Replace("http://", "");
+            string scheme = Domain.ToLower().StartsWith("https://") ? "https://" : "http://";
+            Domain = Domain.ToLower().Replace(scheme, "");
 
             if (!Domain.ToLower().StartsWith("www."))
                 Domain = "www." + Domain;
 
-            if (!Domain.ToLower().StartsWith("http://"))
-                Domain = "http://" + Domain;
+            if (!Domain.ToLower().StartsWith(scheme))
+                Domain = scheme + Domain;
 
             if (Seccode == "SECURITY_CODE_PLACEHOLDER")
                 IsMathch = true;

@@ -27,8 +27,8 @@ namespace SMSManager
                 stringbuilder.Append(string.Format("{0}username={1}&password={2}&numbers=",
                     "", Encode(username), Encode(password)));
                 stringbuilder.Append(Numders);
-                stringbuilder.Append(string.Format("&message={0}", message));
-                stringbuilder.Append(string.Format("&sender={0}", sender));
+                stringbuilder.Append(string.Format("&message={0}", Encode(message)));
+                stringbuilder.Append(string.Format("&sender={0}", Encode(sender)));
                 stringbuilder.Append(string.Format("&Rmduplicated={0}", Rmduplicated));
                 stringbuilder.Append(string.Format("&datetime={0}", msgDateTime));
                 stringbuilder.Append(string.Format("&offset={0}", offset));
@@ -103,7 +103,7 @@ namespace SMSManager
                 stringbuilder.Append(string.Format("{0}username={1}&password={2}&numbers=",
                     "", Encode(username), Encode(password)));
                 stringbuilder.Append(Numders);
-                stringbuilder.Append(string.Format("&message={0}", message));
+                stringbuilder.Append(string.Format("&message={0}", Encode(message)));
                 stringbuilder.Append(string.Format("&Rmduplicated={0}", Rmduplicated));
                 stringbuilder.Append("&return=xml");
                 parameters = stringbuilder.ToString();
@@ -165,8 +165,9 @@ namespace SMSManager
                 StringBuilder stringbuilder = new StringBuilder();
                 stringbuilder.Append(string.Format("{0}username={1}&password={2}",
                     "", Encode(User.UserName), Encode(User.Password)));
-                stringbuilder.Append(string.Format("&xmlstring={0}", XMLstring));
+                stringbuilder.Append(string.Format("&xmlstring={0}", Encode(XMLstring)));
                 stringbuilder.Append(string.Format("&readfrom={0}", readfrom));
+                stringbuilder.Append(string.Format("&datetime={0}", msgDateTime));
                 stringbuilder.Append(string.Format("&offsetzone={0}", offset));
                 stringbuilder.Append(string.Format("&zonename={0}", zoneis));
                 stringbuilder.Append(string.Format("&justcalc={0}", justcalc));

@@ -20,7 +20,7 @@ namespace SMSManager
             List<Sender> colSenders = new List<Sender>();
             try
             {
-                string reqUriStringSnd = Provider.PrivateAPI + "GetAllSenders.php?username=" + User.UserName + "&password=" + User.Password +
+                string reqUriStringSnd = Provider.PrivateAPI + "GetAllSenders.php?username=" + Functions.Encode(User.UserName) + "&password=" + Functions.Encode(User.Password) +
                     "&return=" + returnType + "&maxperone=5000";
                 WebRequest reqSnd = HttpWebRequest.Create(reqUriStringSnd);
                 WebProxy proxyobi = new WebProxy();
@@ -76,7 +76,7 @@ namespace SMSManager
             List<Sender> colSenders = new List<Sender>();
             try
             {
-                string reqUriStringSnd = Provider.PrivateAPI + "GetAllSenders.php?username=" + User.UserName + "&password=" + User.Password +
+                string reqUriStringSnd = Provider.PrivateAPI + "GetAllSenders.php?username=" + Functions.Encode(User.UserName) + "&password=" + Functions.Encode(User.Password) +
                     "&return=" + returnType + "&SnderType=Yes&maxperone=5000";
                 WebRequest reqSnd = HttpWebRequest.Create(reqUriStringSnd);
                 WebProxy proxyobi = new WebProxy();
@@ -147,8 +147,8 @@ namespace SMSManager
             }
             try
             {
-                string reqUriString = Provider.PrivateAPI + "addSender.php?username=" + User.UserName + "&password=" + User.Password +
-                    "&Sendername=" + SenderName + "&return=" + returnType;
+                string reqUriString = Provider.PrivateAPI + "addSender.php?username=" + Functions.Encode(User.UserName) + "&password=" + Functions.Encode(User.Password) +
+                    "&Sendername=" + Functions.Encode(SenderName) + "&return=" + returnType;
                 WebRequest req = HttpWebRequest.Create(reqUriString);
                 WebProxy proxyobi = new WebProxy();
                 if (proxy.UseProxy && proxy.UseProxy)
@@ -193,29 +193,28 @@ namespace SMSManager
                         result = "غير مصرح لك بالعملية";
                         return result;
                     }
-                    string reqUriString = Provider.PrivateAPI + "deleteSender.php?username=" + User.UserName + "&password=" + User.Password +
-                        "&SenderId=" + SenderId + "&return=string";
-                    WebRequest req = HttpWebRequest.Create(reqUriString);
-                    WebProxy proxyobi = new WebProxy();
-                    if (proxy.UseProxy && proxy.UseProxy)
-                    {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        proxyobi.Credentials = nc;
-                        proxyobi.BypassProxyOnLocal = true;
-                        req.Proxy = proxyobi;
-                    }
-
-                    using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
-                    {
-                        result = sr.ReadToEnd().Trim();
-                        return result;
-                    }
                 }
-                return result;
+                string reqUriString = Provider.PrivateAPI + "deleteSender.php?username=" + Functions.Encode(User.UserName) + "&password=" + Functions.Encode(User.Password) +
+                    "&SenderId=" + SenderId + "&return=string";
+                WebRequest req = HttpWebRequest.Create(reqUriString);
+                WebProxy proxyobi = new WebProxy();
+                if (proxy.UseProxy && proxy.UseProxy)
+                {
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
+                    {
+                        proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
+                    }
+                    NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    proxyobi.Credentials = nc;
+                    proxyobi.BypassProxyOnLocal = true;
+                    req.Proxy = proxyobi;
+                }
+
+                using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
+                {
+                    result = sr.ReadToEnd().Trim();
+                    return result;
+                }
             }
             catch (Exception ex)
             {
@@ -240,29 +239,28 @@ namespace SMSManager
                         result = "غير مصرح لك بالعملية";
                         return result;
                     }
-                    string reqUriString = Provider.PrivateAPI + "setDefultSender.php?username=" + User.UserName + "&password=" + User.Password +
-                        "&SenderId=" + SenderId + "&return=string";
-                    WebRequest req = HttpWebRequest.Create(reqUriString);
-                    WebProxy proxyobi = new WebProxy();
-                    if (proxy.UseProxy && proxy.UseProxy)
-                    {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        proxyobi.Credentials = nc;
-                        proxyobi.BypassProxyOnLocal = true;
-                        req.Proxy = proxyobi;
-                    }
-
-                    using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
-                    {
-                        result = sr.ReadToEnd().Trim();
-                        return result;
-                    }
                 }
-                return result;
+                string reqUriString = Provider.PrivateAPI + "setDefultSender.php?username=" + Functions.Encode(User.UserName) + "&password=" + Functions.Encode(User.Password) +
+                    "&SenderId=" + SenderId + "&return=string";
+                WebRequest req = HttpWebRequest.Create(reqUriString);
+                WebProxy proxyobi = new WebProxy();
+                if (proxy.UseProxy && proxy.UseProxy)
+                {
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
+                    {
+                        proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
+                    }
+                    NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    proxyobi.Credentials = nc;
+                    proxyobi.BypassProxyOnLocal = true;
+                    req.Proxy = proxyobi;
+                }
+
+                using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
+                {
+                    result = sr.ReadToEnd().Trim();
+                    return result;
+                }
             }
             catch (Exception ex)
             {
@@ -288,29 +286,28 @@ namespace SMSManager
                         result = "غير مصرح لك بالعملية";
                         return result;
                     }
-                    string reqUriString = Provider.PrivateAPI + "ActiveSendername.php?username=" + User.UserName + "&password=" + User.Password +
-                        "&Snderid=" + SenderId + "&Activecode=" + Activecode + "&return=string";
-                    WebRequest req = HttpWebRequest.Create(reqUriString);
-                    WebProxy proxyobi = new WebProxy();
-                    if (proxy.UseProxy && proxy.UseProxy)
-                    {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        proxyobi.Credentials = nc;
-                        proxyobi.BypassProxyOnLocal = true;
-                        req.Proxy = proxyobi;
-                    }
-
-                    using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
-                    {
-                        result = sr.ReadToEnd().Trim();
-                        return result;
-                    }
                 }
-                return result;
+                string reqUriString = Provider.PrivateAPI + "ActiveSendername.php?username=" + Functions.Encode(User.UserName) + "&password=" + Functions.Encode(User.Password) +
+                    "&Snderid=" + SenderId + "&Activecode=" + Activecode + "&return=string";
+                WebRequest req = HttpWebRequest.Create(reqUriString);
+                WebProxy proxyobi = new WebProxy();
+                if (proxy.UseProxy && proxy.UseProxy)
+                {
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
+                    {
+                        proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
+                    }
+                    NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    proxyobi.Credentials = nc;
+                    proxyobi.BypassProxyOnLocal = true;
+                    req.Proxy = proxyobi;
+                }
+
+                using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
+                {
+                    result = sr.ReadToEnd().Trim();
+                    return result;
+                }
             }
             catch (Exception ex)
             {

@@ -52,6 +52,9 @@ public class LibraryTests : IDisposable
         int code;
         Functions.GetUser(out code);
         Assert.Equal(104, code);
+        Provider.Domain = "https://sms.example";
+        Provider.GetAPI("SECURITY_CODE_PLACEHOLDER");
+        Assert.Equal("https://www.sms.example/", Provider.Domain);
     }
 
     [Fact]
@@ -77,10 +80,11 @@ public class LibraryTests : IDisposable
     [Fact]
     public void SendNow_TakesOnePointANumberAndArchivesEachNumber()
     {
-        string reply = SMS.Send("tests", "1", "966500000002,966500000003,966500000002", "Shop", "hello", "1");
+        string reply = SMS.Send("tests", "1", "966500000002,966500000003,966500000002", "Shop", "Buy 1+1 & save", "1");
         Assert.Equal("1", Field(reply, "Code"));
         Assert.Equal(98m, Functions.GetBalance());
-        string archive = Functions.GetArchieve(datetime: DateTime.Now.ToString("yyyy-MM-dd"), sendername: "Shop");
+        Assert.StartsWith("Local IP: ", Info.IP());
+        string archive = Functions.GetArchieve(datetime: DateTime.Now.ToString("yyyy-MM-dd"), sendername: "Shop", msg: "1+1 & save");
         Assert.Equal(new[] { "966500000002", "966500000003" }, XElement.Parse(archive).Elements("SMS").Select(m => m.Element("Number").Value));
         Assert.Empty(XElement.Parse(Functions.GetArchieve(datetime: DateTime.Now.AddDays(-1).ToString("yyyy-MM-dd"))).Elements("SMS"));
     }
@@ -89,11 +93,11 @@ public class LibraryTests : IDisposable
     public void SendLater_HoldsThePointsAsTheHangedBalance()
     {
         string when = DateTime.Now.AddDays(2).ToString("yyyy-MM-dd HH:mm");
-        SMS.Send("tests", "1", "966500000002", "Shop", "later", "0", when);
+        SMS.Send("tests", "1", "966500000002", "Shop", "later 1+1", "0", when);
         Assert.Equal(99m, Functions.GetBalance());
         Assert.Equal(1m, User.HangedBalance);
-        string later = Functions.GetArchieveLater(datetime: DateTime.Now.ToString("yyyy-MM-dd"), datetime2: DateTime.Now.AddDays(3).ToString("yyyy-MM-dd"));
-        Assert.Equal("later", XElement.Parse(later).Element("SMS").Element("Text").Value);
+        string later = Functions.GetArchieveLater(datetime: DateTime.Now.ToString("yyyy-MM-dd"), datetime2: DateTime.Now.AddDays(3).ToString("yyyy-MM-dd"), msg: "1+1");
+        Assert.Equal("later 1+1", XElement.Parse(later).Element("SMS").Element("Text").Value);
         Assert.Empty(XElement.Parse(Functions.GetArchieve()).Elements("SMS"));
     }
 
@@ -109,7 +113,7 @@ public class LibraryTests : IDisposable
     [Fact]
     public void CountPoints_CountsPartsPerNumberAndTakesNothing()
     {
-        string reply = SMS.CountPoints("966500000002,966500000003", new string('ب', 71), "1");
+        string reply = SMS.CountPoints("966500000002,966500000003", new string('ب', 70) + "&", "1");
         Assert.Equal("4", Field(reply, "Points"));
         Assert.Equal(100m, Functions.GetBalance());
     }
@@ -117,7 +121,7 @@ public class LibraryTests : IDisposable
     static string Batch(params string[] rows)
     {
         string xml = "<SMS>" + string.Concat(rows.Select(r => "<Message><Number>966500000002</Number><Text>" + r + "</Text><Sender>Shop</Sender></Message>")) + "</SMS>";
-        return Uri.EscapeDataString(xml);
+        return xml;
     }
 
     [Fact]
@@ -129,21 +133,26 @@ public class LibraryTests : IDisposable
         string reply = SMS.SendPrivate("tests", "1", Batch("first", new string('a', 160 * 153), "third"), "tests", senduntilendofcharge: "1");
         Assert.Equal("1", Field(reply, "Sent"));
         Assert.Equal(99m, Functions.GetBalance());
+        SMS.SendPrivate("tests", "1", Batch("soon &amp; later"), "tests", DateTime.Now.AddDays(1).ToString("yyyy-MM-dd HH:mm"));
+        Assert.Equal(98m, Functions.GetBalance());
+        Assert.Equal(1m, User.HangedBalance);
+        Assert.Equal("soon & later", XElement.Parse(Functions.GetArchieveLater()).Element("SMS").Element("Text").Value);
     }
 
     [Fact]
     public void Senders_AreListedAddedActivatedMadeDefaultAndDeleted()
     {
         Assert.Equal(new[] { "Shop", "Promo" }, Senders.GetSenders().Select(s => s.SenderName));
-        Assert.StartsWith("1:", Senders.AddSender("Club", "string"));
-        var club = Senders.GetSenders().Single(s => s.SenderName == "Club");
+        Assert.StartsWith("1:", Senders.AddSender("Club A&B", "string"));
+        var club = Senders.GetSenders().Single(s => s.SenderName == "Club A&B");
         Assert.Equal(Senders.SenderStatus.New, club.Status);
         Assert.Equal(2, Senders.GetActivated().Count);
         Assert.StartsWith("0:", Senders.ActivateSender(club.ID.ToString(), "wrong"));
         Assert.StartsWith("1:", Senders.ActivateSender(club.ID.ToString(), gateway.Senders.Last().Code));
         Assert.Equal("مفعل", Senders.GetActivated().Last().State);
+        Assert.Equal("1", Field(SMS.Send("tests", "1", "966500000002", "Club A&B", "hello", "1"), "Code"));
         Assert.StartsWith("1:", Senders.SetDefualtSender(club.ID.ToString()));
-        Assert.Equal("Club", Senders.GetSenders().Single(s => s.ISDefult).SenderName);
+        Assert.Equal("Club A&B", Senders.GetSenders().Single(s => s.ISDefult).SenderName);
         Assert.StartsWith("1:", Senders.DeleteSender(club.ID.ToString()));
         Assert.Equal(2, Senders.GetSenders().Count);
     }
@@ -151,10 +160,11 @@ public class LibraryTests : IDisposable
     [Fact]
     public void GroupNumbers_AreInsertedAddedListedAndDeleted()
     {
-        string group = Field(Contacts.Insert("0", "966500000002,966500000003", "xml", "friends"), "GroupID");
+        string group = Field(Contacts.Insert("0", "+966500000002,966500000003", "xml", "friends"), "GroupID");
         Assert.Equal("1", Field(Contacts.Add(group, "966500000004", "xml"), "Added"));
         var numbers = XElement.Parse(Functions.GetNumbers(group, searchword: "0000")).Elements("Mobile").ToList();
         Assert.Equal(3, numbers.Count);
+        Assert.Single(XElement.Parse(Functions.GetNumbers(group, searchword: "+966")).Elements("Mobile"));
         Assert.StartsWith("1:", Contacts.Delete(numbers[0].Element("ID").Value));
         var page = XElement.Parse(Functions.GetNumbers(group, "2", "1")).Elements("Mobile");
         Assert.Equal("966500000004", page.Single().Element("Number").Value);
@@ -164,10 +174,12 @@ public class LibraryTests : IDisposable
     public void ChangePassword_NeedsTheCurrentOne()
     {
         Assert.StartsWith("103:", Functions.ChangePassword("wrong", "next"));
-        Assert.StartsWith("1:", Functions.ChangePassword("demo123", "next"));
+        Assert.StartsWith("1:", Functions.ChangePassword("demo123", "n&xt+1"));
         Assert.False(Functions.CheckUser());
-        User.Password = "next";
+        User.Password = "n&xt+1";
         Assert.True(Functions.CheckUser());
+        Assert.Equal(2, Senders.GetSenders().Count);
+        Assert.Equal("1", Field(Contacts.Add("0", "966500000004", "xml"), "Added"));
     }
 
     [Fact]

@@ -56,7 +56,7 @@ Public Class FrmSendPrivateSMSe
         End If
         Dim Data As New DataSet("SMS")
         Data.Tables.Add(Table)
-        Return Uri.EscapeDataString(Data.GetXml())
+        Return Data.GetXml()
     End Function
 
     ''' <summary>

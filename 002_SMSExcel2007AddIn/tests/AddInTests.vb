@@ -160,11 +160,11 @@ Public Class AddInTests
 
     <Fact>
     Public Sub SendScreen_CountsThenSendsEachRowWithItsOwnText()
-        Dim Screen As FrmSendPrivateSMSe = SendScreen("Hello Sara")
+        Dim Screen As FrmSendPrivateSMSe = SendScreen("Hello Sara & Ali +1")
         Screen.BtnCount.PerformClick()
         Assert.Equal("عدد النقاط المطلوبة: 2", Screen.LblResult.Text)
         Screen.BtnSend.PerformClick()
-        Assert.Equal({"966500000002 أهلا أحمد", "966500000003 Hello Sara"}, Gateway.Sent.Select(Function(M) M.Number & " " & M.Text))
+        Assert.Equal({"966500000002 أهلا أحمد", "966500000003 Hello Sara & Ali +1"}, Gateway.Sent.Select(Function(M) M.Number & " " & M.Text))
         Assert.Equal("الرصيد : 98", Ribbon.LblBalance.Label)
     End Sub
 

@@ -136,9 +136,9 @@ namespace SmsGateway
                             return Reply(p, 0, "لا توجد أرقام");
                         if (file == "countsmspoints.php")
                             return Reply(p, 1, "عدد النقاط: " + points, "Points", points);
-                        DateTime when = DateTime.Now;
                         bool later = !string.IsNullOrEmpty(p["datetime"]);
-                        if (later && !DateTime.TryParse(p["datetime"], out when))
+                        DateTime? when = When(p);
+                        if (when == null)
                             return Reply(p, 0, "وقت الإرسال غير صحيح");
                         string refused = Refusal(me, new[] { p["sender"] }, points);
                         if (refused != null)
@@ -147,7 +147,7 @@ namespace SmsGateway
                         if (later)
                             me.Hanged += points;
                         foreach (var number in numbers)
-                            (later ? Scheduled : Sent).Add(new Message { ID = ++lastId, UserID = me.ID, Number = number, Text = text, Sender = p["sender"], Time = when });
+                            (later ? Scheduled : Sent).Add(new Message { ID = ++lastId, UserID = me.ID, Number = number, Text = text, Sender = p["sender"], Time = when.Value });
                         return Reply(p, 1, (later ? "تمت جدولة الرسالة، النقاط: " : "تم إرسال الرسالة، النقاط: ") + points, "Points", points);
                     }
                 case "sendsmsspi.php":
@@ -159,6 +159,10 @@ namespace SmsGateway
                         int total = rows.Sum(r => r.Numbers.Count * Parts(r.Text));
                         if (!string.IsNullOrEmpty(p["justcalc"]))
                             return Reply(p, 1, "عدد النقاط المطلوبة: " + total, "Points", total);
+                        bool later = !string.IsNullOrEmpty(p["datetime"]);
+                        DateTime? when = When(p);
+                        if (when == null)
+                            return Reply(p, 0, "وقت الإرسال غير صحيح");
                         string refused = Refusal(me, rows.Select(r => r.Sender), string.IsNullOrEmpty(p["senduntilendofcharge"]) ? total : 0);
                         if (refused != null)
                             return Reply(p, refused == Short ? 1010 : 1013, refused);
@@ -169,10 +173,12 @@ namespace SmsGateway
                             if (points > me.Balance)
                                 break;
                             me.Balance -= points;
+                            if (later)
+                                me.Hanged += points;
                             used += points;
                             sent++;
                             foreach (var number in row.Numbers)
-                                Sent.Add(new Message { ID = ++lastId, UserID = me.ID, Number = number, Text = row.Text, Sender = row.Sender, Time = DateTime.Now });
+                                (later ? Scheduled : Sent).Add(new Message { ID = ++lastId, UserID = me.ID, Number = number, Text = row.Text, Sender = row.Sender, Time = when.Value });
                         }
                         return Reply(p, 1, "تم إرسال " + sent + " رسالة، النقاط: " + used, "Sent", sent, "Points", used);
                     }
@@ -258,6 +264,13 @@ namespace SmsGateway
             if (senders.Any(name => !Senders.Any(s => s.UserID == me.ID && s.Name == name && s.State == "yes")))
                 return "اسم المرسل غير مفعل لحسابك";
             return points > me.Balance ? Short : null;
+        }
+
+        /// <summary>The asked send time: now when none is asked, null when it can't be read.</summary>
+        static DateTime? When(NameValueCollection p)
+        {
+            DateTime when;
+            return string.IsNullOrEmpty(p["datetime"]) ? DateTime.Now : DateTime.TryParse(p["datetime"], out when) ? when : (DateTime?)null;
         }
 
         SenderName Mine(Account me, string id)
