@@ -94,25 +94,22 @@ namespace SMSManager
         {
             try
             {
-                string Error = "";
-                string usernameb = User.UserName;
-                string passwordb = User.Password;
-                string p5272 = "";
+                string returnString = "";
                 string requestFields = "";
 
-                StringBuilder sb5192 = new StringBuilder();
-                sb5192.Append(string.Format("{0}username={1}&password={2}&gId=", Error, Functions.Encode(usernameb), Functions.Encode(passwordb)));
-                sb5192.Append(GroupID);
-                sb5192.Append(string.Format("&numbers={0}", Functions.Encode(numbers)));
-                sb5192.Append(string.Format("&name={0}", Functions.Encode(name)));
-                sb5192.Append("&return=" + returnType);
-                sb5192.Append("&nSeparator=,");
+                StringBuilder stringbuilder = new StringBuilder();
+                stringbuilder.Append(string.Format("{0}username={1}&password={2}&gId=", "", Functions.Encode(User.UserName), Functions.Encode(User.Password)));
+                stringbuilder.Append(GroupID);
+                stringbuilder.Append(string.Format("&numbers={0}", Functions.Encode(numbers)));
+                stringbuilder.Append(string.Format("&name={0}", Functions.Encode(name)));
+                stringbuilder.Append("&return=" + returnType);
+                stringbuilder.Append("&nSeparator=,");
 
-                requestFields = sb5192.ToString();
+                requestFields = stringbuilder.ToString();
 
                 StreamWriter RequestWriter = null;
-                string serverip = Provider.PrivateAPI + "addNumbers.php?";
-                WebRequest request8981 = HttpWebRequest.Create(serverip);
+                string Url = Provider.PrivateAPI + "addNumbers.php?";
+                WebRequest request = HttpWebRequest.Create(Url);
                 WebProxy proxyobi = new WebProxy();
 
                 if (proxy.UseProxy)
@@ -121,19 +118,19 @@ namespace SMSManager
                     {
                         proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
-                    NetworkCredential c7881 = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                    proxyobi.Credentials = c7881;
+                    NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    proxyobi.Credentials = nc;
                     proxyobi.BypassProxyOnLocal = true;
-                    request8981.Proxy = proxyobi;
+                    request.Proxy = proxyobi;
                 }
 
-                (request8981 as HttpWebRequest).Method = "POST";
-                (request8981 as HttpWebRequest).ContentLength = System.Text.Encoding.UTF8.GetByteCount(requestFields);
-                (request8981 as HttpWebRequest).ContentType = "application/x-www-form-urlencoded";
+                request.Method = "POST";
+                request.ContentLength = System.Text.Encoding.UTF8.GetByteCount(requestFields);
+                request.ContentType = "application/x-www-form-urlencoded";
 
                 try
                 {
-                    RequestWriter = new StreamWriter((request8981 as HttpWebRequest).GetRequestStream());
+                    RequestWriter = new StreamWriter(request.GetRequestStream());
                     RequestWriter.Write(requestFields);
                 }
                 catch (Exception ex)
@@ -145,13 +142,13 @@ namespace SMSManager
                         RequestWriter.Close();
                 }
 
-                HttpWebResponse response = (HttpWebResponse)(request8981 as HttpWebRequest).GetResponse();
+                HttpWebResponse response = (HttpWebResponse)request.GetResponse();
                 StreamReader sr = null;
                 sr = new StreamReader(response.GetResponseStream());
-                p5272 = sr.ReadToEnd();
+                returnString = sr.ReadToEnd();
                 sr.Close();
 
-                return p5272;
+                return returnString;
             }
             catch (Exception Err)
             {

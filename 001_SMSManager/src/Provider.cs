@@ -53,16 +53,16 @@ namespace SMSManager
                 string WithReturnString = "";
                 string requestFields = "";
 
-                StringBuilder sb5192 = new StringBuilder();
-                sb5192.Append("hashcodeis=" + hashcode);
+                StringBuilder stringbuilder = new StringBuilder();
+                stringbuilder.Append("hashcodeis=" + hashcode);
 
-                requestFields = sb5192.ToString();
+                requestFields = stringbuilder.ToString();
 
                 StreamWriter RequestWriter = null;
                 if (!Domain.EndsWith("/"))
                     Domain = Domain + "/";
-                string serverip = Domain + "getapi.php?";
-                WebRequest request8981 = HttpWebRequest.Create(serverip);
+                string Url = Domain + "getapi.php?";
+                WebRequest request = HttpWebRequest.Create(Url);
                 WebProxy proxyobi = new WebProxy();
 
                 if (proxy.UseProxy)
@@ -71,20 +71,20 @@ namespace SMSManager
                     {
                         proxyobi = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
-                    NetworkCredential c7881 = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                    proxyobi.Credentials = c7881;
+                    NetworkCredential nc = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    proxyobi.Credentials = nc;
                     proxyobi.BypassProxyOnLocal = true;
-                    request8981.Proxy = proxyobi;
+                    request.Proxy = proxyobi;
                 }
 
-                (request8981 as HttpWebRequest).Method = "POST";
-                (request8981 as HttpWebRequest).ContentLength = System.Text.Encoding.UTF8.GetByteCount(requestFields);
-                (request8981 as HttpWebRequest).ContentType = "application/x-www-form-urlencoded";
+                request.Method = "POST";
+                request.ContentLength = System.Text.Encoding.UTF8.GetByteCount(requestFields);
+                request.ContentType = "application/x-www-form-urlencoded";
 
                 try
                 {
                     // Send the data.
-                    RequestWriter = new StreamWriter((request8981 as HttpWebRequest).GetRequestStream());
+                    RequestWriter = new StreamWriter(request.GetRequestStream());
                     RequestWriter.Write(requestFields);
                 }
                 catch (Exception ex)
@@ -96,7 +96,7 @@ namespace SMSManager
                         RequestWriter.Close();
                 }
 
-                HttpWebResponse response = (HttpWebResponse)(request8981 as HttpWebRequest).GetResponse();
+                HttpWebResponse response = (HttpWebResponse)request.GetResponse();
                 StreamReader sr = null;
                 sr = new StreamReader(response.GetResponseStream());
                 WithReturnString = sr.ReadToEnd();
