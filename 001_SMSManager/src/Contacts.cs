@@ -50,7 +50,7 @@ namespace SMSManager
 
                 WebRequest req = HttpWebRequest.Create(reqUriString);
                 WebProxy proxyobi = new WebProxy();
-                if (proxy.UseProxy && proxy.UseProxy)
+                if (proxy.UseProxy)
                 {
                     if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
@@ -181,7 +181,7 @@ namespace SMSManager
                     "&id=" + ID + "&return=" + returnType;
                 WebRequest req = HttpWebRequest.Create(reqUriString);
                 WebProxy proxyobi = new WebProxy();
-                if (proxy.UseProxy && proxy.UseProxy)
+                if (proxy.UseProxy)
                 {
                     if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {

@@ -27,17 +27,14 @@ namespace SMSManager
                 WebProxy myProxy = new WebProxy();
                 if (proxy.UseProxy == true)
                 {
-                    if (proxy.UseProxy == true)
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        myProxy.Credentials = myCreden;
-                        myProxy.BypassProxyOnLocal = true;
-                        Myrequests.Proxy = myProxy;
+                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
+                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    myProxy.Credentials = myCreden;
+                    myProxy.BypassProxyOnLocal = true;
+                    Myrequests.Proxy = myProxy;
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {
@@ -65,17 +62,14 @@ namespace SMSManager
                 WebProxy myProxy = new WebProxy();
                 if (proxy.UseProxy == true)
                 {
-                    if (proxy.UseProxy == true)
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        myProxy.Credentials = myCreden;
-                        myProxy.BypassProxyOnLocal = true;
-                        Myrequests.Proxy = myProxy;
+                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
+                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    myProxy.Credentials = myCreden;
+                    myProxy.BypassProxyOnLocal = true;
+                    Myrequests.Proxy = myProxy;
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {
@@ -130,17 +124,14 @@ namespace SMSManager
                 WebProxy myProxy = new WebProxy();
                 if (proxy.UseProxy == true)
                 {
-                    if (proxy.UseProxy == true)
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        myProxy.Credentials = myCreden;
-                        myProxy.BypassProxyOnLocal = true;
-                        Myrequests.Proxy = myProxy;
+                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
+                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    myProxy.Credentials = myCreden;
+                    myProxy.BypassProxyOnLocal = true;
+                    Myrequests.Proxy = myProxy;
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {
@@ -182,17 +173,14 @@ namespace SMSManager
             WebProxy myProxy = new WebProxy();
             if (proxy.UseProxy == true)
             {
-                if (proxy.UseProxy == true)
+                if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                 {
-                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                    {
-                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                    }
-                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                    myProxy.Credentials = myCreden;
-                    myProxy.BypassProxyOnLocal = true;
-                    Myrequests.Proxy = myProxy;
+                    myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                 }
+                NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                myProxy.Credentials = myCreden;
+                myProxy.BypassProxyOnLocal = true;
+                Myrequests.Proxy = myProxy;
             }
             using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
             {
@@ -216,17 +204,14 @@ namespace SMSManager
             myProxy = new WebProxy();
             if (proxy.UseProxy == true)
             {
-                if (proxy.UseProxy == true)
+                if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                 {
-                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                    {
-                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                    }
-                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                    myProxy.Credentials = myCreden;
-                    myProxy.BypassProxyOnLocal = true;
-                    Myrequests.Proxy = myProxy;
+                    myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                 }
+                NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                myProxy.Credentials = myCreden;
+                myProxy.BypassProxyOnLocal = true;
+                Myrequests.Proxy = myProxy;
             }
             using (StreamReader sr2 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
             {
@@ -262,17 +247,14 @@ namespace SMSManager
             WebProxy myProxy = new WebProxy();
             if (proxy.UseProxy == true)
             {
-                if (proxy.UseProxy == true)
+                if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                 {
-                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                    {
-                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                    }
-                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                    myProxy.Credentials = myCreden;
-                    myProxy.BypassProxyOnLocal = true;
-                    Myrequests.Proxy = myProxy;
+                    myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                 }
+                NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                myProxy.Credentials = myCreden;
+                myProxy.BypassProxyOnLocal = true;
+                Myrequests.Proxy = myProxy;
             }
 
             using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
@@ -304,17 +286,14 @@ namespace SMSManager
             WebProxy myProxy = new WebProxy();
             if (proxy.UseProxy == true)
             {
-                if (proxy.UseProxy == true)
+                if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                 {
-                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                    {
-                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                    }
-                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                    myProxy.Credentials = myCreden;
-                    myProxy.BypassProxyOnLocal = true;
-                    Myrequests.Proxy = myProxy;
+                    myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                 }
+                NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                myProxy.Credentials = myCreden;
+                myProxy.BypassProxyOnLocal = true;
+                Myrequests.Proxy = myProxy;
             }
 
             using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
@@ -345,17 +324,14 @@ namespace SMSManager
                 WebProxy myProxy = new WebProxy();
                 if (proxy.UseProxy == true)
                 {
-                    if (proxy.UseProxy == true)
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        myProxy.Credentials = myCreden;
-                        myProxy.BypassProxyOnLocal = true;
-                        Myrequests.Proxy = myProxy;
+                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
+                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    myProxy.Credentials = myCreden;
+                    myProxy.BypassProxyOnLocal = true;
+                    Myrequests.Proxy = myProxy;
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {
@@ -383,17 +359,14 @@ namespace SMSManager
                 WebProxy myProxy = new WebProxy();
                 if (proxy.UseProxy == true)
                 {
-                    if (proxy.UseProxy == true)
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        myProxy.Credentials = myCreden;
-                        myProxy.BypassProxyOnLocal = true;
-                        Myrequests.Proxy = myProxy;
+                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
+                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    myProxy.Credentials = myCreden;
+                    myProxy.BypassProxyOnLocal = true;
+                    Myrequests.Proxy = myProxy;
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {
@@ -421,17 +394,14 @@ namespace SMSManager
                 WebProxy myProxy = new WebProxy();
                 if (proxy.UseProxy == true)
                 {
-                    if (proxy.UseProxy == true)
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        myProxy.Credentials = myCreden;
-                        myProxy.BypassProxyOnLocal = true;
-                        Myrequests.Proxy = myProxy;
+                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
+                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    myProxy.Credentials = myCreden;
+                    myProxy.BypassProxyOnLocal = true;
+                    Myrequests.Proxy = myProxy;
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {

@@ -21,17 +21,14 @@ namespace SMSManager
                 Myrequests = WebRequest.Create(Url);
                 if (proxy.UseProxy == true)
                 {
-                    if (proxy.UseProxy == true)
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        myProxy.Credentials = myCreden;
-                        myProxy.BypassProxyOnLocal = true;
-                        Myrequests.Proxy = myProxy;
+                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
+                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    myProxy.Credentials = myCreden;
+                    myProxy.BypassProxyOnLocal = true;
+                    Myrequests.Proxy = myProxy;
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {
@@ -60,17 +57,14 @@ namespace SMSManager
                 Myrequests = WebRequest.Create(Url);
                 if (proxy.UseProxy == true)
                 {
-                    if (proxy.UseProxy == true)
+                    if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
-                        if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
-                        {
-                            myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
-                        }
-                        NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
-                        myProxy.Credentials = myCreden;
-                        myProxy.BypassProxyOnLocal = true;
-                        Myrequests.Proxy = myProxy;
+                        myProxy = new WebProxy(proxy.ProxyServer, Convert.ToInt32(proxy.ProxyPort));
                     }
+                    NetworkCredential myCreden = new NetworkCredential(proxy.ProxyUser, proxy.ProxyPassword);
+                    myProxy.Credentials = myCreden;
+                    myProxy.BypassProxyOnLocal = true;
+                    Myrequests.Proxy = myProxy;
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {

@@ -24,7 +24,7 @@ namespace SMSManager
                     "&return=" + returnType + "&maxperone=5000";
                 WebRequest reqSnd = HttpWebRequest.Create(reqUriStringSnd);
                 WebProxy proxyobi = new WebProxy();
-                if (proxy.UseProxy && proxy.UseProxy)
+                if (proxy.UseProxy)
                 {
                     if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
@@ -80,7 +80,7 @@ namespace SMSManager
                     "&return=" + returnType + "&SnderType=Yes&maxperone=5000";
                 WebRequest reqSnd = HttpWebRequest.Create(reqUriStringSnd);
                 WebProxy proxyobi = new WebProxy();
-                if (proxy.UseProxy && proxy.UseProxy)
+                if (proxy.UseProxy)
                 {
                     if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
@@ -151,7 +151,7 @@ namespace SMSManager
                     "&Sendername=" + Functions.Encode(SenderName) + "&return=" + returnType;
                 WebRequest req = HttpWebRequest.Create(reqUriString);
                 WebProxy proxyobi = new WebProxy();
-                if (proxy.UseProxy && proxy.UseProxy)
+                if (proxy.UseProxy)
                 {
                     if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
@@ -198,7 +198,7 @@ namespace SMSManager
                     "&SenderId=" + SenderId + "&return=string";
                 WebRequest req = HttpWebRequest.Create(reqUriString);
                 WebProxy proxyobi = new WebProxy();
-                if (proxy.UseProxy && proxy.UseProxy)
+                if (proxy.UseProxy)
                 {
                     if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
@@ -244,7 +244,7 @@ namespace SMSManager
                     "&SenderId=" + SenderId + "&return=string";
                 WebRequest req = HttpWebRequest.Create(reqUriString);
                 WebProxy proxyobi = new WebProxy();
-                if (proxy.UseProxy && proxy.UseProxy)
+                if (proxy.UseProxy)
                 {
                     if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
@@ -291,7 +291,7 @@ namespace SMSManager
                     "&Snderid=" + SenderId + "&Activecode=" + Activecode + "&return=string";
                 WebRequest req = HttpWebRequest.Create(reqUriString);
                 WebProxy proxyobi = new WebProxy();
-                if (proxy.UseProxy && proxy.UseProxy)
+                if (proxy.UseProxy)
                 {
                     if (proxy.ProxyServer != string.Empty && proxy.ProxyPort != string.Empty)
                     {
