@@ -15,7 +15,7 @@ namespace SMSManager
 
         public bool SendGMail()
         {
-            bool Error = false;
+            bool Sent = false;
             try
             {
                 using (MailMessage mail = new MailMessage())
@@ -34,13 +34,13 @@ namespace SMSManager
 
                     SmtpServer.Send(mail);
                 }
-                Error = true;
+                Sent = true;
             }
             catch (Exception ex)
             {
-                Error = false;
+                Sent = false;
             }
-            return Error;
+            return Sent;
         }
     }
 }
