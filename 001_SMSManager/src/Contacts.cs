@@ -65,8 +65,7 @@ namespace SMSManager
                 using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
                 {
                     returned_result = sr.ReadToEnd().Trim();
-                    Message = returned_result;
-                    return Message;
+                    return returned_result;
                 }
             }
             catch (Exception ex)
@@ -196,8 +195,7 @@ namespace SMSManager
                 using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
                 {
                     returned_result = sr.ReadToEnd().Trim();
-                    Message = returned_result;
-                    return Message;
+                    return returned_result;
                 }
             }
             catch (Exception ex)

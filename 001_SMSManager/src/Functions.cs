@@ -138,8 +138,7 @@ namespace SMSManager
 
                     MyMessage = sr1.ReadToEnd();
 
-                    string xmlstr = MyMessage;
-                    StringReader theReader = new StringReader(xmlstr);
+                    StringReader theReader = new StringReader(MyMessage);
                     DataSet theDataSet = new DataSet();
 
                     theDataSet.ReadXml(theReader);
@@ -260,10 +259,7 @@ namespace SMSManager
             using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
             {
 
-                string returnString = sr1.ReadToEnd().Trim();
-
-
-                return returnString;
+                return sr1.ReadToEnd().Trim();
             }
         }
         public static string GetArchieveLater(string Page = "", string maxperone = "", string recivername = "", string msg = "", string sendername = "", string datetime = "", string datetime2 = "")
@@ -299,10 +295,7 @@ namespace SMSManager
             using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
             {
 
-                string returnString = sr1.ReadToEnd().Trim();
-
-
-                return returnString;
+                return sr1.ReadToEnd().Trim();
             }
         }
         public static string GetNumbers(string gsubid = "", string Page = "", string maxperone = "", string searchword = "")
@@ -335,8 +328,7 @@ namespace SMSManager
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {
-                    string returnString = sr1.ReadToEnd().Trim();
-                    return returnString;
+                    return sr1.ReadToEnd().Trim();
                 }
 
             }
@@ -370,8 +362,7 @@ namespace SMSManager
                 }
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {
-                    string MI = sr1.ReadToEnd().Trim();
-                    return MI;
+                    return sr1.ReadToEnd().Trim();
                 }
             }
             catch (Exception exp)
@@ -406,8 +397,7 @@ namespace SMSManager
                 using (StreamReader sr1 = new StreamReader(Myrequests.GetResponse().GetResponseStream()))
                 {
 
-                    string MI = sr1.ReadToEnd().Trim();
-                    return MI;
+                    return sr1.ReadToEnd().Trim();
                 }
 
             }

@@ -17,18 +17,14 @@ namespace SMSManager
         {
             try
             {
-                string username = User.UserName;
-                string password = User.Password;
-                string sender = SenderName;
                 string returnString = "";
                 string parameters = null;
-                string message = MsgText;
                 StringBuilder stringbuilder = new StringBuilder();
                 stringbuilder.Append(string.Format("{0}username={1}&password={2}&numbers=",
-                    "", Encode(username), Encode(password)));
+                    "", Encode(User.UserName), Encode(User.Password)));
                 stringbuilder.Append(Numders);
-                stringbuilder.Append(string.Format("&message={0}", Encode(message)));
-                stringbuilder.Append(string.Format("&sender={0}", Encode(sender)));
+                stringbuilder.Append(string.Format("&message={0}", Encode(MsgText)));
+                stringbuilder.Append(string.Format("&sender={0}", Encode(SenderName)));
                 stringbuilder.Append(string.Format("&Rmduplicated={0}", Rmduplicated));
                 stringbuilder.Append(string.Format("&datetime={0}", msgDateTime));
                 stringbuilder.Append(string.Format("&offset={0}", offset));
@@ -94,16 +90,13 @@ namespace SMSManager
         {
             try
             {
-                string username = User.UserName;
-                string password = User.Password;
                 string returnString = "";
                 string parameters = null;
-                string message = MsgText;
                 StringBuilder stringbuilder = new StringBuilder();
                 stringbuilder.Append(string.Format("{0}username={1}&password={2}&numbers=",
-                    "", Encode(username), Encode(password)));
+                    "", Encode(User.UserName), Encode(User.Password)));
                 stringbuilder.Append(Numders);
-                stringbuilder.Append(string.Format("&message={0}", Encode(message)));
+                stringbuilder.Append(string.Format("&message={0}", Encode(MsgText)));
                 stringbuilder.Append(string.Format("&Rmduplicated={0}", Rmduplicated));
                 stringbuilder.Append("&return=xml");
                 parameters = stringbuilder.ToString();

@@ -166,8 +166,7 @@ namespace SMSManager
                 using (StreamReader sr = new StreamReader(req.GetResponse().GetResponseStream()))
                 {
                     returned_result = sr.ReadToEnd().Trim();
-                    Message = returned_result;
-                    return Message;
+                    return returned_result;
                 }
             }
             catch (Exception ex)
@@ -218,7 +217,7 @@ namespace SMSManager
             }
             catch (Exception ex)
             {
-                return result = ex.Message;
+                return ex.Message;
             }
         }
 
@@ -264,7 +263,7 @@ namespace SMSManager
             }
             catch (Exception ex)
             {
-                return result = ex.Message;
+                return ex.Message;
             }
         }
 
@@ -311,7 +310,7 @@ namespace SMSManager
             }
             catch (Exception ex)
             {
-                return result = ex.Message;
+                return ex.Message;
             }
         }
     }
