@@ -54,8 +54,8 @@ Public Class Ribbon1
         Me.GrpSMS = Me.Factory.CreateRibbonGroup
         Me.BtnSenders = Me.Factory.CreateRibbonButton
         Me.BtnSendSMS = Me.Factory.CreateRibbonButton
-        Me.Button1 = Me.Factory.CreateRibbonButton
-        Me.Button2 = Me.Factory.CreateRibbonButton
+        Me.BtnArchive = Me.Factory.CreateRibbonButton
+        Me.BtnAbout = Me.Factory.CreateRibbonButton
         Me.Tab1.SuspendLayout()
         Me.Tab2.SuspendLayout()
         Me.GrpLogin.SuspendLayout()
@@ -131,8 +131,8 @@ Public Class Ribbon1
         '
         Me.GrpSMS.Items.Add(Me.BtnSenders)
         Me.GrpSMS.Items.Add(Me.BtnSendSMS)
-        Me.GrpSMS.Items.Add(Me.Button1)
-        Me.GrpSMS.Items.Add(Me.Button2)
+        Me.GrpSMS.Items.Add(Me.BtnArchive)
+        Me.GrpSMS.Items.Add(Me.BtnAbout)
         Me.GrpSMS.Label = "البرنامج"
         Me.GrpSMS.Name = "GrpSMS"
         Me.GrpSMS.Visible = False
@@ -153,23 +153,23 @@ Public Class Ribbon1
         Me.BtnSendSMS.Name = "BtnSendSMS"
         Me.BtnSendSMS.ShowImage = True
         '
-        'Button1
+        'BtnArchive
         '
-        Me.Button1.ControlSize = Microsoft.Office.Core.RibbonControlSize.RibbonControlSizeLarge
-        Me.Button1.Image = My.Resources.Resources.mail128
-        Me.Button1.Label = "أرشيف.الرسائل.المرسلة"
-        Me.Button1.Name = "Button1"
-        Me.Button1.ShowImage = True
-        Me.Button1.Visible = False
+        Me.BtnArchive.ControlSize = Microsoft.Office.Core.RibbonControlSize.RibbonControlSizeLarge
+        Me.BtnArchive.Image = My.Resources.Resources.mail128
+        Me.BtnArchive.Label = "أرشيف.الرسائل.المرسلة"
+        Me.BtnArchive.Name = "BtnArchive"
+        Me.BtnArchive.ShowImage = True
+        Me.BtnArchive.Visible = False
         '
-        'Button2
+        'BtnAbout
         '
-        Me.Button2.ControlSize = Microsoft.Office.Core.RibbonControlSize.RibbonControlSizeLarge
-        Me.Button2.Image = My.Resources.Resources.software_green_2
-        Me.Button2.Label = "المــطــور"
-        Me.Button2.Name = "Button2"
-        Me.Button2.ShowImage = True
-        Me.Button2.Visible = False
+        Me.BtnAbout.ControlSize = Microsoft.Office.Core.RibbonControlSize.RibbonControlSizeLarge
+        Me.BtnAbout.Image = My.Resources.Resources.software_green_2
+        Me.BtnAbout.Label = "المــطــور"
+        Me.BtnAbout.Name = "BtnAbout"
+        Me.BtnAbout.ShowImage = True
+        Me.BtnAbout.Visible = False
         '
         'Ribbon1
         '
@@ -201,9 +201,9 @@ Public Class Ribbon1
     Public WithEvents LblBalance As Microsoft.Office.Tools.Ribbon.RibbonLabel
     Public WithEvents Tab1 As Microsoft.Office.Tools.Ribbon.RibbonTab
     Friend WithEvents Tab2 As Microsoft.Office.Tools.Ribbon.RibbonTab
-    Friend WithEvents Button1 As Microsoft.Office.Tools.Ribbon.RibbonButton
+    Friend WithEvents BtnArchive As Microsoft.Office.Tools.Ribbon.RibbonButton
     Friend WithEvents BtnAccountInfo As Microsoft.Office.Tools.Ribbon.RibbonButton
-    Friend WithEvents Button2 As Microsoft.Office.Tools.Ribbon.RibbonButton
+    Friend WithEvents BtnAbout As Microsoft.Office.Tools.Ribbon.RibbonButton
 
     Private Sub Ribbon1_Load(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonUIEventArgs) Handles MyBase.Load
 
@@ -254,7 +254,7 @@ Public Class Ribbon1
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnArchive.Click
 
     End Sub
 
@@ -265,10 +265,10 @@ Public Class Ribbon1
     End Sub
 
     ''' <summary>
-    ''' Button2 starts hidden in the designer, so this handler runs only if other code makes it
+    ''' BtnAbout starts hidden in the designer, so this handler runs only if other code makes it
     ''' visible.
     ''' </summary>
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Button2.Click
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnAbout.Click
         Dim MyForm As New AboutBox1
         MyForm.Show()
         MyForm.TopMost = True

@@ -111,7 +111,7 @@ Public Class AddInTests
         Assert.Equal("الاسم : Demo Customer", Info.LblName.Text)
         Assert.Equal("الجوال : 966500000001", Info.LblMobile.Text)
         Assert.Equal("الرصيد : 100", Info.LblBalance.Text)
-        Ribbon.Button2.PerformClick()
+        Ribbon.BtnAbout.PerformClick()
         Dim About As AboutBox1 = Application.OpenForms.OfType(Of AboutBox1).Single
         Assert.Equal("SMSExcel2007AddIn", About.LabelProductName.Text)
         Assert.Equal("الإصدار 1.0.0.0", About.LabelVersion.Text)
