@@ -22,25 +22,25 @@ Partial Class FrmLogin
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.LblSite = New System.Windows.Forms.Label()
         Me.TxtSite = New System.Windows.Forms.TextBox()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.LblUserName = New System.Windows.Forms.Label()
         Me.TxtUserName = New System.Windows.Forms.TextBox()
-        Me.Label3 = New System.Windows.Forms.Label()
+        Me.LblPassword = New System.Windows.Forms.Label()
         Me.TxtPassword = New System.Windows.Forms.TextBox()
-        Me.Label4 = New System.Windows.Forms.Label()
+        Me.LblSecCode = New System.Windows.Forms.Label()
         Me.TxtSecCode = New System.Windows.Forms.TextBox()
         Me.LblError = New System.Windows.Forms.Label()
         Me.BtnOK = New System.Windows.Forms.Button()
         Me.BtnCancel = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
-        'Label1
+        'LblSite
         '
-        Me.Label1.Location = New System.Drawing.Point(12, 15)
-        Me.Label1.Size = New System.Drawing.Size(110, 20)
-        Me.Label1.Text = "الموقع"
-        Me.Label1.Name = "Label1"
+        Me.LblSite.Location = New System.Drawing.Point(12, 15)
+        Me.LblSite.Size = New System.Drawing.Size(110, 20)
+        Me.LblSite.Text = "الموقع"
+        Me.LblSite.Name = "LblSite"
         '
         'TxtSite
         '
@@ -49,12 +49,12 @@ Partial Class FrmLogin
         Me.TxtSite.Name = "TxtSite"
         Me.TxtSite.TabIndex = 1
         '
-        'Label2
+        'LblUserName
         '
-        Me.Label2.Location = New System.Drawing.Point(12, 45)
-        Me.Label2.Size = New System.Drawing.Size(110, 20)
-        Me.Label2.Text = "اسم المستخدم"
-        Me.Label2.Name = "Label2"
+        Me.LblUserName.Location = New System.Drawing.Point(12, 45)
+        Me.LblUserName.Size = New System.Drawing.Size(110, 20)
+        Me.LblUserName.Text = "اسم المستخدم"
+        Me.LblUserName.Name = "LblUserName"
         '
         'TxtUserName
         '
@@ -63,12 +63,12 @@ Partial Class FrmLogin
         Me.TxtUserName.Name = "TxtUserName"
         Me.TxtUserName.TabIndex = 3
         '
-        'Label3
+        'LblPassword
         '
-        Me.Label3.Location = New System.Drawing.Point(12, 75)
-        Me.Label3.Size = New System.Drawing.Size(110, 20)
-        Me.Label3.Text = "كلمة المرور"
-        Me.Label3.Name = "Label3"
+        Me.LblPassword.Location = New System.Drawing.Point(12, 75)
+        Me.LblPassword.Size = New System.Drawing.Size(110, 20)
+        Me.LblPassword.Text = "كلمة المرور"
+        Me.LblPassword.Name = "LblPassword"
         '
         'TxtPassword
         '
@@ -78,12 +78,12 @@ Partial Class FrmLogin
         Me.TxtPassword.Name = "TxtPassword"
         Me.TxtPassword.TabIndex = 5
         '
-        'Label4
+        'LblSecCode
         '
-        Me.Label4.Location = New System.Drawing.Point(12, 105)
-        Me.Label4.Size = New System.Drawing.Size(110, 20)
-        Me.Label4.Text = "كود الأمان"
-        Me.Label4.Name = "Label4"
+        Me.LblSecCode.Location = New System.Drawing.Point(12, 105)
+        Me.LblSecCode.Size = New System.Drawing.Size(110, 20)
+        Me.LblSecCode.Text = "كود الأمان"
+        Me.LblSecCode.Name = "LblSecCode"
         '
         'TxtSecCode
         '
@@ -125,13 +125,13 @@ Partial Class FrmLogin
         Me.Controls.Add(Me.BtnOK)
         Me.Controls.Add(Me.LblError)
         Me.Controls.Add(Me.TxtSecCode)
-        Me.Controls.Add(Me.Label4)
+        Me.Controls.Add(Me.LblSecCode)
         Me.Controls.Add(Me.TxtPassword)
-        Me.Controls.Add(Me.Label3)
+        Me.Controls.Add(Me.LblPassword)
         Me.Controls.Add(Me.TxtUserName)
-        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.LblUserName)
         Me.Controls.Add(Me.TxtSite)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.LblSite)
         Me.AcceptButton = Me.BtnOK
         Me.CancelButton = Me.BtnCancel
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
@@ -145,13 +145,13 @@ Partial Class FrmLogin
 
     End Sub
 
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents LblSite As System.Windows.Forms.Label
     Friend WithEvents TxtSite As System.Windows.Forms.TextBox
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents LblUserName As System.Windows.Forms.Label
     Friend WithEvents TxtUserName As System.Windows.Forms.TextBox
-    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents LblPassword As System.Windows.Forms.Label
     Friend WithEvents TxtPassword As System.Windows.Forms.TextBox
-    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents LblSecCode As System.Windows.Forms.Label
     Friend WithEvents TxtSecCode As System.Windows.Forms.TextBox
     Friend WithEvents LblError As System.Windows.Forms.Label
     Friend WithEvents BtnOK As System.Windows.Forms.Button

@@ -6,7 +6,7 @@ Public Class FrmLogin
     ''' </summary>
     Private Sub BtnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOK.Click
         ' The first empty field is named before any call to the site.
-        Dim Empty As Label = If(TxtSite.Text.Trim = "", Label1, If(TxtUserName.Text.Trim = "", Label2, If(TxtPassword.Text = "", Label3, If(TxtSecCode.Text.Trim = "", Label4, Nothing))))
+        Dim Empty As Label = If(TxtSite.Text.Trim = "", LblSite, If(TxtUserName.Text.Trim = "", LblUserName, If(TxtPassword.Text = "", LblPassword, If(TxtSecCode.Text.Trim = "", LblSecCode, Nothing))))
         If Empty IsNot Nothing Then
             LblError.Text = "الرجاء إدخال " & Empty.Text
             Exit Sub
