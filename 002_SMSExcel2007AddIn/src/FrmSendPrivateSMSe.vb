@@ -21,7 +21,7 @@ Public Class FrmSendPrivateSMSe
         Next
         CmbNumbers.Items.Clear()
         CmbMessages.Items.Clear()
-        Dim LastColumn As String = Globals.SMSAddIn.GetLatColumnName()
+        Dim LastColumn As String = Globals.SMSAddIn.GetLastColumnName()
         For Each First As Char In " ABCDEFGHIJKLMNOPQRSTUVWXYZ"
             For Each Second As Char In "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
                 CmbNumbers.Items.Add((First & Second).Trim)

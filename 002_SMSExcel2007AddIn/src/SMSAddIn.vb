@@ -247,25 +247,25 @@ Public NotInheritable Class SMSAddIn
         End With
 
     End Sub
-    Public Function GetLatColumn() As Integer
+    Public Function GetLastColumn() As Integer
         Try
 
             ' Application.Cells is the active sheet. The last cell is the corner of the used area
             ' and need not hold a value.
-            GetLatColumn = Application.Cells.SpecialCells(Excel.XlCellType.xlCellTypeLastCell).Column
+            GetLastColumn = Application.Cells.SpecialCells(Excel.XlCellType.xlCellTypeLastCell).Column
 
         Catch ex As Exception
             ' 0 means the lookup failed, for example when there is no active sheet.
-            GetLatColumn = 0
+            GetLastColumn = 0
         End Try
 
     End Function
-    Public Function GetLatColumnName() As String
-        ' GetLatColumn returns 0 when the lookup throws.
-        Dim LastColumn As Integer = GetLatColumn()
+    Public Function GetLastColumnName() As String
+        ' GetLastColumn returns 0 when the lookup throws.
+        Dim LastColumn As Integer = GetLastColumn()
         ' Adding 64 maps column 1 to "A" (code 65) and column 26 to "Z".
         If LastColumn <= 26 Then ' where 26 reflects z
-            GetLatColumnName = Chr(LastColumn + 64)
+            GetLastColumnName = Chr(LastColumn + 64)
         Else ' handles aa through zz
             ' Subtracting 1 before Mod and \ keeps column 26 as Z rather than rolling over. Column
             ' 28 gives FirstLetter 27 Mod 26 + 1 = 2 (B) and prefix 27 \ 26 = 1 (A), so "AB".
@@ -274,12 +274,12 @@ Public NotInheritable Class SMSAddIn
             LastColumn = (LastColumn - 1) \ 26
             ' The prefix letter reaches Z at column 702, so this yields two letters for columns 27
             ' through 702 (AA to ZZ).
-            GetLatColumnName = Chr(64 + LastColumn) & Chr(64 + FirstLetter)
+            GetLastColumnName = Chr(64 + LastColumn) & Chr(64 + FirstLetter)
         End If
     End Function
     Public Function GetNextColumnName() As String
         ' This is one past the last used column, so a last column of 26 gives 27, which is "AA".
-        Dim LastColumn As Integer = GetLatColumn() + 1
+        Dim LastColumn As Integer = GetLastColumn() + 1
         If LastColumn <= 26 Then ' where 26 reflects z
             GetNextColumnName = Chr(LastColumn + 64)
         Else ' handles aa through zz

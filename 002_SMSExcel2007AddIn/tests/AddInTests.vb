@@ -182,7 +182,7 @@ Public Class AddInTests
         Dim Cases = {({26, "Z", "AA"}), ({27, "AA", "AB"}), ({52, "AZ", "BA"})}
         For Each Expected In Cases
             App.ActiveSheet.Cells(1, Expected(0)).Value2 = "x"
-            Assert.Equal(Expected(1), Globals.SMSAddIn.GetLatColumnName())
+            Assert.Equal(Expected(1), Globals.SMSAddIn.GetLastColumnName())
             Assert.Equal(Expected(2), Globals.SMSAddIn.GetNextColumnName())
         Next
     End Sub
